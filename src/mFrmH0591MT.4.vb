@@ -69,13 +69,7 @@ Partial Public Class mFrmH0591MT
                 'フッー１レコードでない
                 '前のレコードより変わった
                 If gintData_SDATE <> gintBack_SDATE Or gintData_TENPO <> gintBack_TENPO Or gintData_REGNO <> gintBack_REGNO Or gintData_KUBN <> gintBack_KUBN Or gintData_DENP <> gintBack_DENP Then
-                    'シーケンスごとのエラーのリスト
-                    If gblnSEQ_ERR(intNO) = False Then
-                        If gudtURTZ(intLINE).mintERR > 0 Then
-                            gblnSEQ_ERR(intNO) = True
-                        End If
-                    End If
-                    'キー項目が代わった
+                    'キー項目が代わった（この行のエラーは下で新しいシーケンスに付ける）
                     '前の行がの金融機関番号・科目 届先が異なる場合、その行を最終行とする
                     'ループ変数が１以上ならば
                     gudtURTZ(intLINE - 1).mintLine = 999

@@ -709,9 +709,8 @@ LoopEnd:
 				MsgBox("実行処理を終了しました。")
 				gobjCommDB.psbログ出力("実行処理を終了しました。")
 			Else
+				' In auto-run the result is only logged, with no message box; the caller closes the form.
 				gobjCommDB.psbログ出力("実行処理を終了しました。")
-				' In auto-run the result is only logged and the form closes, with no message box.
-				Me.Close()
 			End If
 		Else
 			If gblnAutoRun = False Then
@@ -719,7 +718,6 @@ LoopEnd:
 				gobjCommDB.psbログ出力("実行中にエラーが発生しました。")
 			Else
 				gobjCommDB.psbログ出力("実行中にエラーが発生しました。")
-				Me.Close()
 			End If
 		End If
 

@@ -1,0 +1,118 @@
+Imports System.Collections.Concurrent
+Imports System.Reflection
+Imports System.Threading
+
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
+''' <summary>
+''' Runs the program's form on one UI thread, as the program itself does, and gives the tests the
+''' database and the files the form works on.
+''' </summary>
+Public Module TestHelper
+
+    Public Const CSV_HEAD As String = "店舗,日付,時刻,伝票,行,レジ,区分,JAN,予備,部門,数量,単価,原価,金額,担当者,カード"
+    Public Const CONNECTION As String = "Host=127.0.0.1;Port=5432;Username=h0591mt;Password=h0591mt;Database=h0591mt"
+
+    Private ReadOnly mobjQueue As New BlockingCollection(Of Action)
+    Private ReadOnly mobjThread As Thread = fncStartThread()
+
+    Private Function fncStartThread() As Thread
+        Dim t As New Thread(Sub()
+                                For Each a In mobjQueue.GetConsumingEnumerable()
+                                    a()
+                                Next
+                            End Sub) With {.IsBackground = True}
+        t.SetApartmentState(ApartmentState.STA)
+        t.Start()
+        Return t
+    End Function
+
+    ''' <summary>UIスレッドで実行（例外は呼出側へ）</summary>
+    Public Sub UI(ByVal a As Action)
+        Dim ex As Exception = Nothing
+        Using done As New ManualResetEventSlim
+            mobjQueue.Add(Sub()
+                              Try
+                                  a()
+                              Catch e As Exception
+                                  ex = e
+                              End Try
+                              done.Set()
+                          End Sub)
+            done.Wait()
+        End Using
+        If ex IsNot Nothing Then Throw New Exception("UI: " & ex.Message, ex)
+    End Sub
+
+    Public ReadOnly Property Frm As mFrmH0591MT
+        Get
+            Return H0591MT.My.MyProject.Forms.mFrmH0591MT
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' 前の画面を閉じ、共通変数を初期状態に戻し、売上テーブルを空にして画面を開く（Load と Shown）。
+    ''' The program reads its INI folder beside the running exe, which here is the test host.
+    ''' </summary>
+    Public Sub StartForm(Optional ByVal strCSV As String = Nothing)
+        UI(Sub()
+               If H0591MT.My.MyProject.Forms.m_mFrmH0591MT IsNot Nothing AndAlso Frm.Visible Then Frm.Close()
+               For Each f As FieldInfo In GetType(mdlH0591MT).GetFields(BindingFlags.Public Or BindingFlags.Static)
+                   If Not f.IsLiteral AndAlso Not f.FieldType.IsValueType AndAlso f.FieldType.GetConstructor(Type.EmptyTypes) IsNot Nothing Then
+                       f.SetValue(Nothing, Activator.CreateInstance(f.FieldType))
+                   End If
+               Next
+               gblnAutoRun = False
+               Dim strIni As String = Path.Combine(Application.StartupPath, "INI")
+               Directory.CreateDirectory(strIni)
+               For Each s In Directory.GetFiles(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "INI"))
+                   File.Copy(s, Path.Combine(strIni, Path.GetFileName(s)), True)
+               Next
+               For Each d In {"READ_FILE", "READ_OK_FILE", "READ_NG_FILE", "CSV", "PDF"}
+                   For Each s In Directory.GetFiles("/tmp/H0591MT/" & d)
+                       File.Delete(s)
+                   Next
+               Next
+               Exec("TRUNCATE urtzh, urtzm, urtzt")
+               If strCSV IsNot Nothing Then WriteCSV(strCSV)
+               Frm.Show()
+               Application.DoEvents()
+           End Sub)
+    End Sub
+
+    ''' <summary>取込ファイル（ヘダー行付き）を書く</summary>
+    Public Sub WriteCSV(ByVal strBody As String)
+        File.WriteAllText("/tmp/H0591MT/READ_FILE/URIAGE.CSV", CSV_HEAD & vbLf & strBody.Trim() & vbLf)
+    End Sub
+
+    ''' <summary>Ｆキーパネルのキーを押す（13～24 は Shift の２ページ目）</summary>
+    Public Sub Press(ByVal intKey As Integer)
+        UI(Sub()
+               Frm.CntFP.cntsubFP_Disp(If(intKey > 12, 2, 1))
+               Frm.CntFP.cntFkey_Down_Chk(If(intKey > 12, intKey - 12, intKey))
+               Application.DoEvents()
+           End Sub)
+    End Sub
+
+    Public Function Ctl(ByVal strName As String) As Control
+        Dim c As Control = Nothing
+        UI(Sub() c = Frm.Controls.Find(strName, True).First())
+        Return c
+    End Function
+
+    Public Function Query(ByVal strSQL As String) As DataTable
+        Dim dt As New DataTable
+        Using cnn As New Npgsql.NpgsqlConnection(CONNECTION), da As New Npgsql.NpgsqlDataAdapter(strSQL, cnn)
+            da.Fill(dt)
+        End Using
+        Return dt
+    End Function
+
+    Public Sub Exec(ByVal strSQL As String)
+        Using cnn As New Npgsql.NpgsqlConnection(CONNECTION), cmd As New Npgsql.NpgsqlCommand(strSQL, cnn)
+            cnn.Open()
+            cmd.ExecuteNonQuery()
+        End Using
+    End Sub
+
+End Module
