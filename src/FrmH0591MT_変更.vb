@@ -18,12 +18,10 @@ Public Class FrmH0591MT_変更
     Friend WithEvents dgv定義 As DataGridView
     Friend WithEvents btn保存 As Button
     Friend WithEvents btn閉じる As Button
-    Friend lblMsg As Label
     Private pnlButton As Panel
 
     Private mfiArr As System.Reflection.FieldInfo()     'XmlData の項目（宣言順）
     Private mintCnt As Integer()                        '各項目の元の部分数（Nothing は 0）
-    Private mblnNothing As Boolean()                    '元の値が Nothing
 
     ' 部分の列見出し（１０番目以降は番号）
     Private ReadOnly mstrHead As String() = {"ダミー/フォルダ", "名称/ファイル", "Flag", "Col", "Check", "Num", "Zero", "Byte", "NULL"}
@@ -64,16 +62,6 @@ Public Class FrmH0591MT_変更
             .Location = New Point(120, 8)
         End With
 
-        lblMsg = New Label
-        With lblMsg
-            .Name = "lblMsg"
-            .AutoSize = False
-            .Size = New Size(760, 30)
-            .Location = New Point(230, 8)
-            .ForeColor = Color.Red
-            .TextAlign = ContentAlignment.MiddleLeft
-        End With
-
         pnlButton = New Panel
         With pnlButton
             .Name = "pnlButton"
@@ -81,7 +69,6 @@ Public Class FrmH0591MT_変更
             .Height = 46
             .Controls.Add(btn保存)
             .Controls.Add(btn閉じる)
-            .Controls.Add(lblMsg)
         End With
 
         ' 後から追加した下部パネルが先にドッキングされ、一覧は残りを埋める
@@ -110,14 +97,12 @@ Public Class FrmH0591MT_変更
         mfiArr = GetType(mFrmH0591MT.XmlData).GetFields(System.Reflection.BindingFlags.Public Or System.Reflection.BindingFlags.Instance)
         Array.Sort(mfiArr, Function(a, b) a.MetadataToken.CompareTo(b.MetadataToken))
         ReDim mintCnt(mfiArr.Length - 1)
-        ReDim mblnNothing(mfiArr.Length - 1)
 
         '部分数の最大
         objBox = mXml画面定義
         intMax = mstrHead.Length
         For intI = 0 To mfiArr.Length - 1
             strVal = CType(mfiArr(intI).GetValue(objBox), String)
-            mblnNothing(intI) = (strVal Is Nothing)
             If strVal Is Nothing Then
                 mintCnt(intI) = 0
             Else
@@ -149,7 +134,7 @@ Public Class FrmH0591MT_変更
             dgv定義.Rows.Add()
             dgv定義.Rows(intI).Cells(0).Value = mfiArr(intI).Name
             dgv定義.Rows(intI).Tag = mfiArr(intI)
-            If Not mblnNothing(intI) Then
+            If mintCnt(intI) > 0 Then
                 strArr = CType(mfiArr(intI).GetValue(objBox), String).Split(","c)
                 For intJ = 0 To strArr.Length - 1
                     dgv定義.Rows(intI).Cells(intJ + 1).Value = strArr(intJ)
@@ -173,7 +158,6 @@ Public Class FrmH0591MT_変更
             btn保存.Enabled = True
             btn閉じる.Text = "取消"
         End If
-        lblMsg.Text = ""
     End Sub
 
     '   機能：定義が何も設定されていないか
@@ -190,95 +174,46 @@ Public Class FrmH0591MT_変更
 #Region " 保存 "
     Private Sub btn保存_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btn保存.Click
         Dim intI As Integer
-        Dim udtNew As mFrmH0591MT.XmlData
-        Dim udtOld As mFrmH0591MT.XmlData
         ' Object 型で渡すと VB が GetObjectValue で写しを作り、SetValue が写しに効くため ValueType で持つ
         Dim objBox As ValueType
-        Dim FRA As System.IO.StreamWriter = Nothing
+        Dim FRA As System.IO.StreamWriter
 
-        If gblnRead_only Then Exit Sub
         dgv定義.EndEdit()
 
-        '各行の部分をカンマで結合し、構造体の写しへ設定
+        '各行の部分をカンマで結合し、構造体へ設定
         objBox = mXml画面定義
         For intI = 0 To dgv定義.Rows.Count - 1
-            CType(dgv定義.Rows(intI).Tag, System.Reflection.FieldInfo).SetValue(objBox, fnc行結合(intI))
+            If mintCnt(intI) > 0 Then
+                CType(dgv定義.Rows(intI).Tag, System.Reflection.FieldInfo).SetValue(objBox, fnc行結合(intI))
+            End If
         Next
-        udtNew = CType(objBox, mFrmH0591MT.XmlData)
-
-        'メイン画面の定義と項目データを更新（誤りがあれば元に戻して保存しない）
-        udtOld = mFrmH0591MT.mXml画面定義
-        Try
-            mFrmH0591MT.mXml画面定義 = udtNew
-            mFrmH0591MT.subXml_to_項目Data()
-        Catch ex As Exception
-            sub定義戻し(udtOld)
-            lblMsg.Text = "定義に誤りがあります：" & ex.Message
-            Exit Sub
-        End Try
+        mXml画面定義 = CType(objBox, mFrmH0591MT.XmlData)
 
         'ファイル書込（subXML_NoFile と同じ）
-        Try
-            FRA = New System.IO.StreamWriter(mFrmH0591MT.mstrXml画面定義_File, False, mFrmH0591MT.Shift_JIS)
-            mFrmH0591MT.serializer.Serialize(FRA, udtNew)
-        Catch ex As Exception
-            sub定義戻し(udtOld)
-            lblMsg.Text = "保存できません：" & ex.Message
-            Exit Sub
-        Finally
-            If FRA IsNot Nothing Then FRA.Close()
-        End Try
+        FRA = New System.IO.StreamWriter(mFrmH0591MT.mstrXml画面定義_File, False, mFrmH0591MT.Shift_JIS)
+        mFrmH0591MT.serializer.Serialize(FRA, mXml画面定義)
+        FRA.Close()
 
-        'ファイルパス（メイン画面の Shown と同じ）
+        'メイン画面の定義と項目データ、ファイルパス（メイン画面の Shown と同じ）
+        mFrmH0591MT.mXml画面定義 = mXml画面定義
+        mFrmH0591MT.subXml_to_項目Data()
         gstrReadFile = gudt項目Data(201).strDummy & "\" & gudt項目Data(201).strName
         gstrOKFile = gudt項目Data(202).strDummy & "\" & gudt項目Data(202).strName & "_" & Format(Now, "yyyyMMdd") & ".csv"
         gstrNGFile = gudt項目Data(203).strDummy & "\" & gudt項目Data(203).strName & ".csv"
 
-        mXml画面定義 = udtNew
         gblnSetFlag = True
         Me.Close()
     End Sub
 
-    '   機能：１行の部分をカンマで結合
-    '   引数：行番号
-    '   戻値：結合文字列（元の部分数以上、最後の入力済み部分まで）
+    '   機能：１行の部分（元の部分数）をカンマで結合
     '***************************************************************************
     Private Function fnc行結合(ByVal intI As Integer) As String
-        Dim intJ As Integer
-        Dim intLast As Integer
-        Dim strArr As String()
-        Dim objVal As Object
-
-        intLast = mintCnt(intI) - 1
-        ReDim strArr(dgv定義.Columns.Count - 2)
-        For intJ = 0 To strArr.Length - 1
-            objVal = dgv定義.Rows(intI).Cells(intJ + 1).Value
-            If objVal Is Nothing OrElse IsDBNull(objVal) Then
-                strArr(intJ) = ""
-            Else
-                strArr(intJ) = objVal.ToString
-            End If
-            If strArr(intJ) <> "" AndAlso intJ > intLast Then intLast = intJ
+        Dim strArr(mintCnt(intI) - 1) As String
+        For intJ As Integer = 0 To strArr.Length - 1
+            strArr(intJ) = CStr(dgv定義.Rows(intI).Cells(intJ + 1).Value)
         Next
-
-        If intLast < 0 Then
-            '元が Nothing で何も入力なし
-            If mblnNothing(intI) Then Return Nothing
-            Return ""
-        End If
-        ReDim Preserve strArr(intLast)
         Return String.Join(",", strArr)
     End Function
-
-    '   機能：メイン画面の定義を元に戻す
-    '***************************************************************************
-    Private Sub sub定義戻し(ByVal udtOld As mFrmH0591MT.XmlData)
-        mFrmH0591MT.mXml画面定義 = udtOld
-        Try
-            mFrmH0591MT.subXml_to_項目Data()
-        Catch
-        End Try
-    End Sub
 #End Region
 
 #Region " 閉じる "

@@ -108,10 +108,10 @@ Partial Public Class mFrmH0591MT
                     lblOKNG_Co.Text = Format(gintOKNG_Co, "#0")
                     lblNG_CO.Text = Format(gintNG_Co, "#0")
 
-                    ' After a load, F1, F3, F9, F10, F11, F13, F17 and F21 are set here; only F1
-                    ' is left on.
+                    ' After a load, F1, F3, F9, F10, F11, F13, F17 and F21 are set here; F1 and
+                    ' F3 (中止, back to the start screen) are left on.
                     Fkey(1) = True
-                    Fkey(3) = False
+                    Fkey(3) = True
                     ' F5–F8 are enabled only when at least one warning or failed row exists. F12
                     ' is enabled only when at least one good or warning row exists. Example: 0
                     ' good, 0 warning and 3 failed gives F5–F8 on and F12 off.

@@ -54,7 +54,7 @@ Public Module TestHelper
     ''' 前の画面を閉じ、共通変数を初期状態に戻し、売上テーブルを空にして画面を開く（Load と Shown）。
     ''' The program reads its INI folder beside the running exe, which here is the test host.
     ''' </summary>
-    Public Sub StartForm(Optional ByVal strCSV As String = Nothing)
+    Public Sub StartForm(Optional ByVal strCSV As String = Nothing, Optional ByVal blnClean As Boolean = True)
         UI(Sub()
                If H0591MT.My.MyProject.Forms.m_mFrmH0591MT IsNot Nothing AndAlso Frm.Visible Then Frm.Close()
                For Each f As FieldInfo In GetType(mdlH0591MT).GetFields(BindingFlags.Public Or BindingFlags.Static)
@@ -68,7 +68,7 @@ Public Module TestHelper
                For Each s In Directory.GetFiles(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "INI"))
                    File.Copy(s, Path.Combine(strIni, Path.GetFileName(s)), True)
                Next
-               For Each d In {"READ_FILE", "READ_OK_FILE", "READ_NG_FILE", "CSV", "PDF"}
+               For Each d In If(blnClean, {"READ_FILE", "READ_OK_FILE", "READ_NG_FILE", "CSV", "PDF"}, {})
                    For Each s In Directory.GetFiles("/tmp/H0591MT/" & d)
                        File.Delete(s)
                    Next
