@@ -116,3 +116,47 @@ Public Module TestHelper
     End Sub
 
 End Module
+
+''' <summary>
+''' Answers the modal dialogs that the next key opens, one answer each, from a timer of the UI
+''' thread (the timer runs inside the dialog's own message loop).
+''' </summary>
+Public Module DialogHelper
+
+    ''' <summary>開いた順に answers を１つずつ実行する（画面のタイトルを strTitles に残す）</summary>
+    Public Sub AnswerDialogs(ByVal strTitles As List(Of String), ByVal ParamArray answers() As Action(Of Form))
+        UI(Sub()
+               Dim q As New Queue(Of Action(Of Form))(answers)
+               Dim done As New HashSet(Of Form)
+               Dim t As New System.Windows.Forms.Timer With {.Interval = 150}
+               AddHandler t.Tick, Sub()
+                                      Dim f As Form = Application.OpenForms.Cast(Of Form)().LastOrDefault(Function(x) x IsNot Frm AndAlso x.Visible AndAlso Not done.Contains(x))
+                                      If f Is Nothing Then Exit Sub
+                                      done.Add(f)
+                                      strTitles?.Add(f.Text)
+                                      q.Dequeue()(f)
+                                      If q.Count = 0 Then t.Stop()
+                                  End Sub
+               t.Start()
+           End Sub)
+    End Sub
+
+    ''' <summary>ファイルダイアログでファイル名を入れて開く／保存する</summary>
+    Public Function ChooseFile(ByVal strFile As String) As Action(Of Form)
+        Return Sub(f)
+                   f.Controls.OfType(Of ComboBox)().First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown).Text = strFile
+                   CType(f.AcceptButton, Button).PerformClick()
+               End Sub
+    End Function
+
+    ''' <summary>文字のボタンを押す（Cancel、No など）</summary>
+    Public Function Click(ByVal strButton As String) As Action(Of Form)
+        Return Sub(f) f.Controls.OfType(Of Button)().First(Function(b) b.Text.Replace("&", "") = strButton).PerformClick()
+    End Function
+
+    ''' <summary>ファイルダイアログの「場所」</summary>
+    Public Function DialogFolder(ByVal f As Form) As String
+        Return f.Controls.OfType(Of ComboBox)().First(Function(c) c.GetType().Name = "DirComboBox").Text
+    End Function
+
+End Module
