@@ -52,6 +52,7 @@ Public Module TestHelper
 
     ''' <summary>
     ''' 前の画面を閉じ、共通変数を初期状態に戻し、売上テーブルを空にして画面を開く（Load と Shown）。
+''' blnClean False: the settings, the definition and the folders stay as the last run left them.
     ''' The program reads its INI folder beside the running exe, which here is the test host.
     ''' </summary>
     Public Sub StartForm(Optional ByVal strCSV As String = Nothing, Optional ByVal blnClean As Boolean = True)
@@ -65,7 +66,7 @@ Public Module TestHelper
                gblnAutoRun = False
                Dim strIni As String = Path.Combine(Application.StartupPath, "INI")
                Directory.CreateDirectory(strIni)
-               For Each s In Directory.GetFiles(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "INI"))
+               For Each s In If(blnClean, Directory.GetFiles(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "INI")), {})
                    File.Copy(s, Path.Combine(strIni, Path.GetFileName(s)), True)
                Next
                For Each d In If(blnClean, {"READ_FILE", "READ_OK_FILE", "READ_NG_FILE", "CSV", "PDF"}, {})
