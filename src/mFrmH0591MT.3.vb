@@ -18,6 +18,11 @@ Partial Public Class mFrmH0591MT
                 Me.Close()
                 '再読込
             Case 3
+                ' 中止 after a load: the files that the load locked are let go, so F10 can read again.
+                If gblnRead_File_Lock Then Fs_READ.Close()
+                If gblnOK_File_Lock Then Fs_OK.Close()
+                If gblnNG_File_Lock Then Fs_NG.Close()
+                gblnRead_File_Lock = False : gblnOK_File_Lock = False : gblnNG_File_Lock = False
                 sub画面初期化()
             Case 5
 

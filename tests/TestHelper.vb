@@ -14,6 +14,7 @@ Public Module TestHelper
     Public Const CONNECTION As String = "Host=127.0.0.1;Port=5432;Username=h0591mt;Password=h0591mt;Database=h0591mt"
 
     Private ReadOnly mobjQueue As New BlockingCollection(Of Action)
+    Friend mexDialog As Exception               'a dialog answer that failed
     Private ReadOnly mobjThread As Thread = fncStartThread()
 
     Private Function fncStartThread() As Thread
@@ -41,6 +42,7 @@ Public Module TestHelper
                           End Sub)
             done.Wait()
         End Using
+        If ex Is Nothing Then ex = Threading.Interlocked.Exchange(mexDialog, Nothing)
         If ex IsNot Nothing Then Throw New Exception("UI: " & ex.Message, ex)
     End Sub
 
@@ -135,8 +137,17 @@ Public Module DialogHelper
                                       If f Is Nothing Then Exit Sub
                                       done.Add(f)
                                       strTitles?.Add(f.Text)
-                                      q.Dequeue()(f)
+                                      Dim a As Action(Of Form) = q.Dequeue()
                                       If q.Count = 0 Then t.Stop()
+                                      ' Run from the message queue, so that a dialog the answer opens is answered too.
+                                      f.BeginInvoke(New MethodInvoker(Sub()
+                                                                          Try
+                                                                              a(f)
+                                                                          Catch ex As Exception
+                                                                              mexDialog = ex
+                                                                              f.Close()
+                                                                          End Try
+                                                                      End Sub))
                                   End Sub
                t.Start()
            End Sub)
@@ -153,6 +164,11 @@ Public Module DialogHelper
     ''' <summary>文字のボタンを押す（Cancel、No など）</summary>
     Public Function Click(ByVal strButton As String) As Action(Of Form)
         Return Sub(f) f.Controls.OfType(Of Button)().First(Function(b) b.Text.Replace("&", "") = strButton).PerformClick()
+    End Function
+
+    ''' <summary>メッセージボックスの文言（Mono の MessageBox は文言を自分で描く）</summary>
+    Public Function MessageText(ByVal f As Form) As String
+        Return CStr(f.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(f))
     End Function
 
     ''' <summary>ファイルダイアログの「場所」</summary>
