@@ -9,17 +9,13 @@ Public Class DefinitionTests
         Return Grid(f).Rows.Cast(Of DataGridViewRow).Single(Function(r) CStr(r.Cells(0).Value) = strField)
     End Function
 
-    Private Shared Sub ClickButton(ByVal f As Form, ByVal strText As String)
-        f.Controls.Cast(Of Control).SelectMany(Function(c) c.Controls.Cast(Of Control)).OfType(Of Button).First(Function(b) b.Text = strText).PerformClick()
-    End Sub
-
     <Fact>
     Public Sub F9_ListsEveryEntryReadOnly()
         StartForm()
         Dim obj As New List(Of Object)
         AnswerDialogs(Nothing, Sub(f)
                                    obj.AddRange({Grid(f).ReadOnly, Grid(f).Rows.Count, Row(f, "Xml数量").Cells(4).Value, Row(f, "Xml読込ファイル").Cells(2).Value})
-                                   ClickButton(f, "閉じる")
+                                   Click("閉じる")(f)
                                End Sub)
         Press(9)
         Assert.Equal(New Object() {True, 72, "011", "URIAGE.CSV"}, obj)
@@ -30,14 +26,14 @@ Public Class DefinitionTests
         StartForm()
         AnswerDialogs(Nothing, Sub(f)
                                    Row(f, "Xml数量").Cells(4).Value = "012"
-                                   ClickButton(f, "取消")
+                                   Click("取消")(f)
                                End Sub)
         Press(21)
         UI(Sub() Assert.Equal(11, gudt項目Data(23).intColam))
         AnswerDialogs(Nothing, Sub(f)
                                    Row(f, "Xml数量").Cells(4).Value = "009"
                                    Row(f, "Xml読込ファイル").Cells(2).Value = "URIAGE2.CSV"
-                                   ClickButton(f, "保存")
+                                   Click("保存")(f)
                                End Sub)
         Press(21)
         Assert.Equal("/tmp/H0591MT/READ_FILE\URIAGE2.CSV", Ctl("txtRead_File").Text)

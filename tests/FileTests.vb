@@ -9,13 +9,10 @@ Public Class FileTests
         Dim strFile As String = "/tmp/H0591MT/CSV/other.CSV"
         File.WriteAllText(strFile, CSV_HEAD & vbLf & ImportTests.GOOD & vbLf)
         Dim strTitle As New List(Of String)
-        Dim strFolder As String = Nothing
-        AnswerDialogs(strTitle, Sub(f)
-                                    strFolder = DialogFolder(f)
-                                    ChooseFile(strFile)(f)
-                                End Sub)
+        Dim strFolder As New List(Of String)
+        AnswerDialogs(strTitle, ChooseFile(strFile, strFolder))
         Press(11)
-        Assert.Equal({"売上ＣＳＶ取込処理_H0591MT.csv", "READ_FILE"}, {strTitle(0), strFolder})
+        Assert.Equal({"売上ＣＳＶ取込処理_H0591MT.csv", "READ_FILE"}, {strTitle(0), strFolder(0)})
         Assert.Equal(strFile, Ctl("txtRead_File").Text)
         Press(10)
         Assert.Equal("3", Ctl("lblOK_Co").Text)
@@ -27,13 +24,10 @@ Public Class FileTests
         Press(10)
         Dim strFile As String = "/tmp/H0591MT/PDF/err.csv"
         Dim strTitle As New List(Of String)
-        Dim strFolder As String = Nothing
-        AnswerDialogs(strTitle, Sub(f)
-                                    strFolder = DialogFolder(f)
-                                    ChooseFile(strFile)(f)
-                                End Sub)
+        Dim strFolder As New List(Of String)
+        AnswerDialogs(strTitle, ChooseFile(strFile, strFolder))
         Press(8)
-        Assert.Equal({"売上ＣＳＶ取込処理ＣＳＶ書出し", "CSV"}, {strTitle(0), strFolder})
+        Assert.Equal({"売上ＣＳＶ取込処理ＣＳＶ書出し", "CSV"}, {strTitle(0), strFolder(0)})
         Assert.Equal({"売上ＣＳＶ取込処理(H0591MT)",
                       "ライン,処理日,店舗,レジ番号,伝票番号,行,商品,エラータイプ,",
                       "4,20261215,1,9,1003,1,4901234567894,未処理エラー,,レジ(9),"},

@@ -21,16 +21,12 @@ Public Class ReportTests
         AnswerDialogs(Nothing, Sub(f)
                                    Dim lbl As Label = f.Controls.Cast(Of Control).SelectMany(Function(c) c.Controls.Cast(Of Control)).OfType(Of Label)().First()
                                    strPage.Add(lbl.Text)
-                                   Click2(f, "次頁")
+                                   Click("次頁")(f)
                                    strPage.Add(lbl.Text)
-                                   Click2(f, "閉じる")
+                                   Click("閉じる")(f)
                                End Sub)
         Press(5)
         Assert.Equal({"1 / 2", "2 / 2"}, strPage)
-    End Sub
-
-    Private Shared Sub Click2(ByVal f As Form, ByVal strText As String)
-        f.Controls.Cast(Of Control).SelectMany(Function(c) c.Controls.Cast(Of Control)).OfType(Of Button).First(Function(b) b.Text = strText).PerformClick()
     End Sub
 
     <Fact>

@@ -154,16 +154,18 @@ Public Module DialogHelper
     End Sub
 
     ''' <summary>ファイルダイアログでファイル名を入れて開く／保存する</summary>
-    Public Function ChooseFile(ByVal strFile As String) As Action(Of Form)
+    Public Function ChooseFile(ByVal strFile As String, Optional ByVal strFolders As List(Of String) = Nothing) As Action(Of Form)
         Return Sub(f)
+                   strFolders?.Add(DialogFolder(f))
                    f.Controls.OfType(Of ComboBox)().First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown).Text = strFile
                    CType(f.AcceptButton, Button).PerformClick()
                End Sub
     End Function
 
-    ''' <summary>文字のボタンを押す（Cancel、No など）</summary>
+    ''' <summary>文字のボタンを押す（Cancel、No など。パネルの中のボタンも）</summary>
     Public Function Click(ByVal strButton As String) As Action(Of Form)
-        Return Sub(f) f.Controls.OfType(Of Button)().First(Function(b) b.Text.Replace("&", "") = strButton).PerformClick()
+        Return Sub(f) f.Controls.Cast(Of Control).SelectMany(Function(c) c.Controls.Cast(Of Control).Prepend(c)).OfType(Of Button)().
+                   First(Function(b) b.Text.Replace("&", "") = strButton).PerformClick()
     End Function
 
     ''' <summary>メッセージボックスの文言（Mono の MessageBox は文言を自分で描く）</summary>
