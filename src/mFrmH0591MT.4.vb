@@ -27,6 +27,11 @@ Partial Public Class mFrmH0591MT
         intDATA_CO = CInt(lblRead_Co.Text)
         intNO = 0
         intUP = 1
+        gintBack_SDATE = 0
+        gintBack_TENPO = 0
+        gintBack_REGNO = 0
+        gintBack_KUBN = 0
+        gintBack_DENP = 0
 
         '-------------------------------------------------------------------------------
         ReDim gblnSEQ_ERR(-1)
