@@ -54,7 +54,7 @@ Public Module TestHelper
 
     ''' <summary>
     ''' 前の画面を閉じ、共通変数を初期状態に戻し、売上テーブルを空にして画面を開く（Load と Shown）。
-''' blnClean False: the settings, the definition and the folders stay as the last run left them.
+    ''' blnClean False: the settings, the definition and the folders stay as the last run left them.
     ''' The program reads its INI folder beside the running exe, which here is the test host.
     ''' </summary>
     Public Sub StartForm(Optional ByVal strCSV As String = Nothing, Optional ByVal blnClean As Boolean = True)
