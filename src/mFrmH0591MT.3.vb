@@ -693,7 +693,7 @@ Partial Public Class mFrmH0591MT
             ' Fs_READ is closed so the StreamReader in FncCSV読込処理_GO can open the same path. The
             ' lock is taken again once reading ends.
             Fs_READ.Close()
-            FncCSV読込処理 = FncCSV読込処理_GO()
+            blnOK = FncCSV読込処理_GO()
             lblOK_Co.Text = Format(gintOK_Co, "#0")
             lblOKNG_Co.Text = Format(gintOKNG_Co, "#0")
             lblNG_CO.Text = Format(gintNG_Co, "#0")
@@ -706,8 +706,11 @@ Partial Public Class mFrmH0591MT
             Fs_READ = File.Open(gstrReadFile, FileMode.Open, FileAccess.ReadWrite)
             gblnRead_File_Lock = True
         Else
-            ' On a failed check each stream is closed only if its lock flag is set. The flag is
-            ' then cleared so a later load does not close it twice.
+            blnOK = False
+        End If
+        If Not blnOK Then
+            ' On a failed check or read each stream is closed only if its lock flag is set. The
+            ' flag is then cleared so a later load does not close it twice.
             If gblnRead_File_Lock Then
                 Fs_READ.Close()
                 gblnRead_File_Lock = False
@@ -720,7 +723,6 @@ Partial Public Class mFrmH0591MT
                 Fs_NG.Close()
                 gblnNG_File_Lock = False
             End If
-            blnOK = False
 
         End If
         CntFP.mcntFPstrMsg = ""
@@ -773,7 +775,9 @@ Partial Public Class mFrmH0591MT
             If intLine = 1 Then
                 If gint1LineFlag > 0 And intLine = 1 And Not gstr種別 = "" Then
                     If Trim(stがっこうRecord(0)) <> Trim(gstr種別) Then
-                        MsgBox("ファイルの種別が違います。")
+                        If gblnAutoRun = False Then
+                            MsgBox("ファイルの種別が違います。")
+                        End If
                         FncCSV読込処理_GO = False
                         Exit Do
                     End If
@@ -814,7 +818,7 @@ Partial Public Class mFrmH0591MT
             CntFP.cntsubFP_Disp(6)
         Loop
 
-        SubITEM_SEQ_Set()
+        If FncCSV読込処理_GO Then SubITEM_SEQ_Set()
 
         sr.Close()
 

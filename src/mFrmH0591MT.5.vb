@@ -94,8 +94,8 @@ Partial Public Class mFrmH0591MT
                     '区分
                     .mintKUBN = CInt(Trim(strData))
 
-                    ' Only 1 and 2 are accepted here.
-                    If .mintKUBN <> 1 And .mintKUBN <> 2 Then
+                    ' Only 1, 2 and 3 are accepted here; code 40 (MIX allotment) needs 3.
+                    If .mintKUBN <> 1 And .mintKUBN <> 2 And .mintKUBN <> 3 Then
                         .mintERR = 9
                         .mstrErr = .mstrErr & "," & strName & "(C)"
                     End If

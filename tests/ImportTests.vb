@@ -50,12 +50,28 @@ Public Class ImportTests
     End Sub
 
     <Fact>
-    Public Sub F10_WithoutInputFile_LogsNothingToDo()
+    Public Sub F10_WithoutInputFileOrOfAnotherKind_LoadsNothing()
         StartForm()
         UI(Sub() gblnAutoRun = True)
         Press(10)
         Assert.EndsWith("処理対象はありませんでした。", File.ReadAllLines("/tmp/H0591MT/LOG/H0591MT.log").Last())
         Assert.Equal("", Ctl("lblOK_Co").Text)
+
+        ' 1行目が定義の種別と違う：無人実行ではメッセージなしで読込を止め、ファイルを放す
+        WriteCSV(GOOD)
+        Dim strTitle As New List(Of String)
+        Dim t As System.Windows.Forms.Timer = AnswerDialogs(strTitle, Click("OK"))
+        UI(Sub()
+               gint1LineFlag = 1
+               gstr種別 = "売上データ"
+           End Sub)
+        Press(10)
+        UI(Sub() t.Stop())
+        Assert.Empty(strTitle)
+        Assert.Equal("", Ctl("lblOK_Co").Text)
+        UI(Sub() gint1LineFlag = 0)
+        Press(10)
+        Assert.Equal("3", Ctl("lblOK_Co").Text)
     End Sub
 
     <Fact>

@@ -126,12 +126,15 @@ End Module
 ''' </summary>
 Public Module DialogHelper
 
-    ''' <summary>開いた順に answers を１つずつ実行する（画面のタイトルを strTitles に残す）</summary>
-    Public Sub AnswerDialogs(ByVal strTitles As List(Of String), ByVal ParamArray answers() As Action(Of Form))
+    ''' <summary>
+    ''' 開いた順に answers を１つずつ実行する（画面のタイトルを strTitles に残す）。
+    ''' Returns the timer, to be stopped where the key may open no dialog.
+    ''' </summary>
+    Public Function AnswerDialogs(ByVal strTitles As List(Of String), ByVal ParamArray answers() As Action(Of Form)) As System.Windows.Forms.Timer
+        Dim t As New System.Windows.Forms.Timer With {.Interval = 150}
         UI(Sub()
                Dim q As New Queue(Of Action(Of Form))(answers)
                Dim done As New HashSet(Of Form)
-               Dim t As New System.Windows.Forms.Timer With {.Interval = 150}
                AddHandler t.Tick, Sub()
                                       Dim f As Form = Application.OpenForms.Cast(Of Form)().LastOrDefault(Function(x) x IsNot Frm AndAlso x.Visible AndAlso Not done.Contains(x))
                                       If f Is Nothing Then Exit Sub
@@ -151,7 +154,8 @@ Public Module DialogHelper
                                   End Sub
                t.Start()
            End Sub)
-    End Sub
+        Return t
+    End Function
 
     ''' <summary>ファイルダイアログでファイル名を入れて開く／保存する</summary>
     Public Function ChooseFile(ByVal strFile As String, Optional ByVal strFolders As List(Of String) = Nothing) As Action(Of Form)
