@@ -326,8 +326,8 @@ Partial Public Class mFrmH0591MT
 
         ' Only too few fields fail; columns past gintMaxColumn are ignored.
         If aryIn.Length < gintMaxColumn Then
-            FncFncCSV_Data_Set(intLine, 92, "9")
-            FncFncCSV_Data_Set(intLine, 91, "全体長(" & aryIn.Length & ")")
+            FncCSV_Data_Set(intLine, 92, "9")
+            FncCSV_Data_Set(intLine, 91, "全体長(" & aryIn.Length & ")")
             FncCSV_Data_処理 = False
         Else
             For intCol = 0 To gintMaxColumn - 1
@@ -417,8 +417,8 @@ Partial Public Class mFrmH0591MT
                     strData = "0"
                 End If
             Else
-                FncFncCSV_Data_Set(intLine, 90, "1")
-                FncFncCSV_Data_Set(intLine, 91, strName & "(Nu)")
+                FncCSV_Data_Set(intLine, 90, "1")
+                FncCSV_Data_Set(intLine, 91, strName & "(Nu)")
             End If
         Else
             '数値チェック
@@ -428,18 +428,18 @@ Partial Public Class mFrmH0591MT
                     'バイトチェック
                     If FncByte_check(strData, intByte, intNumeric) = True Then
 
-                        FncFncCSV_Data_Set(intLine, intXml, strData)
+                        FncCSV_Data_Set(intLine, intXml, strData)
                     Else
-                        FncFncCSV_Data_Set(intLine, 90, "1")
-                        FncFncCSV_Data_Set(intLine, 91, strName & "(B)")
+                        FncCSV_Data_Set(intLine, 90, "1")
+                        FncCSV_Data_Set(intLine, 91, strName & "(B)")
                     End If
                 Else
-                    FncFncCSV_Data_Set(intLine, 90, "1")
-                    FncFncCSV_Data_Set(intLine, 91, strName & "(Z)")
+                    FncCSV_Data_Set(intLine, 90, "1")
+                    FncCSV_Data_Set(intLine, 91, strName & "(Z)")
                 End If
             Else
-                FncFncCSV_Data_Set(intLine, 90, "1")
-                FncFncCSV_Data_Set(intLine, 91, strName & "(N)")
+                FncCSV_Data_Set(intLine, 90, "1")
+                FncCSV_Data_Set(intLine, 91, strName & "(N)")
             End If
         End If
 

@@ -69,8 +69,8 @@ Partial Public Class mFrmH0591MT
 
                 CntFP.cntsubFP_Disp(5)
 
-                ' The report form opens in mode 3 only when subPDFFile_Out returns 0.
-                intResult = subPDFFile_Out()
+                ' The report form opens in mode 3 only when FncPDFFile_Out returns 0.
+                intResult = FncPDFFile_Out()
 
 
                 If intResult = 0 Then
@@ -738,9 +738,9 @@ Partial Public Class mFrmH0591MT
     '**************************************************************
     Private Function FncCSV読込処理_GO() As Boolean
         Dim sr As StreamReader
-        Dim stがっこうRecord As String()
+        Dim strRecord As String()
         Dim intLine As Integer
-        Dim strタイトル As String
+        Dim strLine As String
         Dim intBody_CNT As Integer
 
         FncCSV読込処理_GO = True
@@ -765,16 +765,16 @@ Partial Public Class mFrmH0591MT
         ' Peek returns -1 at end of file. An empty file leaves all counts at zero and returns
         ' True.
         Do While sr.Peek() <> -1
-            strタイトル = sr.ReadLine()
+            strLine = sr.ReadLine()
             ' This is a plain comma split, so a quoted field with a comma inside becomes two
             ' fields.
-            stがっこうRecord = Split(strタイトル, ",")
+            strRecord = Split(strLine, ",")
             intLine = intLine + 1
 
 
             If intLine = 1 Then
                 If gint1LineFlag > 0 And intLine = 1 And Not gstr種別 = "" Then
-                    If Trim(stがっこうRecord(0)) <> Trim(gstr種別) Then
+                    If Trim(strRecord(0)) <> Trim(gstr種別) Then
                         If gblnAutoRun = False Then
                             MsgBox("ファイルの種別が違います。")
                         End If
@@ -787,7 +787,7 @@ Partial Public Class mFrmH0591MT
                 If gint1LineFlag > 0 Or gint2LineFlag > 0 Then
                 Else
                     intBody_CNT = intBody_CNT + 1
-                    FncCSV_Data_処理(strタイトル, intBody_CNT)
+                    FncCSV_Data_処理(strLine, intBody_CNT)
                 End If
             End If
 
@@ -795,13 +795,13 @@ Partial Public Class mFrmH0591MT
                 If gint1LineFlag > 0 And gint2LineFlag > 0 Then
                 Else
                     intBody_CNT = intBody_CNT + 1
-                    FncCSV_Data_処理(strタイトル, intBody_CNT)
+                    FncCSV_Data_処理(strLine, intBody_CNT)
                 End If
             End If
 
             If intLine > 2 Then
                 intBody_CNT = intBody_CNT + 1
-                FncCSV_Data_処理(strタイトル, intBody_CNT)
+                FncCSV_Data_処理(strLine, intBody_CNT)
             End If
 
             ' Counts are redrawn every 100 body rows, while the bar moves on every line. Skipped

@@ -356,7 +356,7 @@ Partial Public Class mFrmH0591MT
 		' master.
 		If intTaxKubn <> 2 Then
 
-			Dim mintTAX As Decimal
+			Dim decTAX As Decimal
 
 			With gobjTaxMF
 
@@ -367,9 +367,9 @@ Partial Public Class mFrmH0591MT
 					' A ZDATE of 0 means there is no switch date. A line dated on or after ZDATE
 					' uses RITU2, and an earlier line uses RITU1.
 					If .mintZDATE = 0 Or .mintZDATE > intDate Then
-						mintTAX = .mdecRITU1
+						decTAX = .mdecRITU1
 					Else
-						mintTAX = .mdecRITU2
+						decTAX = .mdecRITU2
 					End If
 
 					If blnIN = True Then
@@ -379,7 +379,7 @@ Partial Public Class mFrmH0591MT
 							.mintInType = intHasu
 							' CInt rounds the rate to a whole number, half to even, so 8.5 becomes
 							' 8.
-							.mintTAX = CInt(mintTAX)
+							.mintTAX = CInt(decTAX)
 							.subTAXIN()
 
 						End With
@@ -389,7 +389,7 @@ Partial Public Class mFrmH0591MT
 
 							.mdecTAXInData = decSouData
 							.mintInType = intHasu
-							.mintTAX = CInt(mintTAX)
+							.mintTAX = CInt(decTAX)
 							.subTAXOut()
 
 						End With
@@ -457,8 +457,8 @@ Partial Public Class mFrmH0591MT
 		' The input file is deleted only after the OK and NG files have been written.
 		If Fnc実行後処理_Go() = True Then
 			' 入力File削除
-			Dim ins1 As New FileInfo(gstrReadFile)
-			ins1.Delete()
+			Dim fiRead As New FileInfo(gstrReadFile)
+			fiRead.Delete()
 		Else
 			Fnc実行後処理 = False
 		End If
@@ -482,7 +482,7 @@ Partial Public Class mFrmH0591MT
 		Dim strOKWrite As String
 		Dim strNGWrite As String
 		' 取込ファイルを開く
-		Dim myRead1Reader As StreamReader = New StreamReader(gstrReadFile, System.Text.Encoding.Default)
+		Dim srRead As StreamReader = New StreamReader(gstrReadFile, System.Text.Encoding.Default)
 
 
 		'件数Set
@@ -496,35 +496,35 @@ Partial Public Class mFrmH0591MT
 		CntFP.cntsubFP_Disp(6)
 		CntFP.Refresh()
 
-		Dim lngCount As Integer = 0
+		Dim intCount As Integer = 0
 
 		' A header flag moves the count start to -1 or -2, so the first one or two lines are read
 		' and dropped and line N of the data lands on gudtURTZ(N). With both flags set, the third
 		' physical line becomes 1. The jump lands on Loop, so the file check still runs first.
 		If gint1LineFlag > 0 And gint2LineFlag > 0 Then
-			lngCount = -2
+			intCount = -2
 			GoTo LoopEnd
 		ElseIf gint1LineFlag > 0 Or gint2LineFlag > 0 Then
-			lngCount = -1
+			intCount = -1
 			GoTo LoopEnd
 		End If
 
 		'OKFile,NGFile作成
-		Do While (myRead1Reader.Peek <> -1)
+		Do While (srRead.Peek <> -1)
 
-			Dim LineData As String = myRead1Reader.ReadLine
-			lngCount = lngCount + 1
+			Dim LineData As String = srRead.ReadLine
+			intCount = intCount + 1
 
-			If lngCount > 0 Then
+			If intCount > 0 Then
 
 				' An error code of 0 goes to the OK file. A code of 9 is an unprocessed error, and
 				' any other non-zero code is a processing error.
-				If gudtURTZ(lngCount).mintERR = 0 Then
+				If gudtURTZ(intCount).mintERR = 0 Then
 					gobjCommDB.mstrCSV_Write_File_Name = gstrOKFile
 
-					strOKWrite = "正常," & Format(lngCount, "#0") & "," & _
-								 Format(gudtURTZ(lngCount).mintSyoriDate, "00000000") & "," & _
-								 Format(gudtURTZ(lngCount).mintSyoriTime, "00000000") & "," & _
+					strOKWrite = "正常," & Format(intCount, "#0") & "," & _
+								 Format(gudtURTZ(intCount).mintSyoriDate, "00000000") & "," & _
+								 Format(gudtURTZ(intCount).mintSyoriTime, "00000000") & "," & _
 								 LineData
 
 					'データワーク項目名書込（タイトル書込）
@@ -532,14 +532,14 @@ Partial Public Class mFrmH0591MT
 
 				Else
 					gobjCommDB.mstrCSV_Write_File_Name = gstrNGFile
-					If gudtURTZ(lngCount).mintERR = 9 Then
-						strNGWrite = "未処理エラー," & Format(lngCount, "#0") & "," & _
-									Replace(gudtURTZ(lngCount).mstrErr, ",", "") & "," & _
+					If gudtURTZ(intCount).mintERR = 9 Then
+						strNGWrite = "未処理エラー," & Format(intCount, "#0") & "," & _
+									Replace(gudtURTZ(intCount).mstrErr, ",", "") & "," & _
 								 LineData
 					Else
 
-						strNGWrite = "処理エラー," & Format(lngCount, "#0") & "," & _
-									 Replace(gudtURTZ(lngCount).mstrErr, ",", "") & "," & _
+						strNGWrite = "処理エラー," & Format(intCount, "#0") & "," & _
+									 Replace(gudtURTZ(intCount).mstrErr, ",", "") & "," & _
 									 LineData
 					End If
 					'エラーデータワーク項目名書込（タイトル書込）
@@ -548,7 +548,7 @@ Partial Public Class mFrmH0591MT
 				End If
 
 				'件数Set
-				CntFP.mcntFPintPbar(1) = lngCount
+				CntFP.mcntFPintPbar(1) = intCount
 				CntFP.cntsubFP_Disp(6)
 			End If
 
@@ -556,7 +556,7 @@ LoopEnd:
 
 		Loop
 
-		myRead1Reader.Close()
+		srRead.Close()
 
 		'件数Set
 		CntFP.mcntFPstrMsg = ""

@@ -391,24 +391,24 @@ Partial Public Class mFrmH0591MT
 
 	End Sub
 	Private Function FncURTZ_Write() As Boolean
-		Dim lngMCount As Integer
-		Dim lngTCount As Integer
+		Dim intMCount As Integer
+		Dim intTCount As Integer
 
 		FncURTZ_Write = True
 		' Index 0 is unused, so Length - 1 is the count and highest index. For example, three
 		' lines give Length 4 and Max 3.
-		lngMCount = gudtM.Length - 1
-		lngTCount = gudtT.Length - 1
+		intMCount = gudtM.Length - 1
+		intTCount = gudtT.Length - 1
 
 
 		ReDim gobjURTZ.mudtM(gudtM.Length)
 		' Arrays are reference types, so mudtM now refers to the gudtM array rather than the one
 		' just sized.
 		gobjURTZ.mudtM = gudtM
-		gobjURTZ.mintM_udt_Max = lngMCount
+		gobjURTZ.mintM_udt_Max = intMCount
 		ReDim gobjURTZ.mudtT(gudtT.Length)
 		gobjURTZ.mudtT = gudtT
-		gobjURTZ.mintT_udt_Max = lngTCount
+		gobjURTZ.mintT_udt_Max = intTCount
 
 		gobjURTZ.mudtKey = gudtKEY
 

@@ -84,7 +84,7 @@ Partial Public Class mFrmH0591MT
     ''' Returns the raw status from pfcCSV_Write_Main: 0 for success, 1 for cancel, 2 for a
     ''' same-file cancel, and any other value as a failure. Every branch shows a status message.
     ''' </summary>
-    Private Function subPDFFile_Out() As Integer
+    Private Function FncPDFFile_Out() As Integer
 
         Dim strPDF_Name As String
 

@@ -17,34 +17,34 @@ Partial Public Class mFrmH0591MT
         Dim decURKIN As Decimal
         Dim decURKINS As Decimal
         Dim clsTAX As cls共通.mclsTAX
-        Dim Kotei1 As Integer
-        Dim Kotei2 As Integer
-        Dim Kotei3 As Integer
-        Dim Kotei4 As Integer
-        Dim Kotei5 As Integer
-        Dim Kotei6 As Integer
-        Dim Kotei7 As Integer
-        Dim Kotei8 As Integer
-        Dim Kotei9 As Integer
-        Dim Kotei10 As Integer
-        Dim Kotei11 As Integer
-        Dim Kotei12 As Integer
+        Dim intFlagDKIN As Integer
+        Dim intFlagDKINS As Integer
+        Dim intFlagUKIN As Integer
+        Dim intFlagUKINS As Integer
+        Dim intFlagURKIN As Integer
+        Dim intFlagURKINS As Integer
+        Dim intFlagDKEI As Integer
+        Dim intFlagDKEIS As Integer
+        Dim intFlagUKEI As Integer
+        Dim intFlagUKEIS As Integer
+        Dim intFlagURKEI As Integer
+        Dim intFlagURKEIS As Integer
 
         ' A flag of 1 means keep the value already on the line, and 0 means fill it in here. These
         ' are local copies, so setting one to 1 below only tells the later steps for this line
         ' that the value is now known. gudt項目Data itself is left unchanged.
-        Kotei1 = gudt項目Data(24).intFlag   '原価税抜き
-        Kotei2 = gudt項目Data(25).intFlag   '原価税込み
-        Kotei3 = gudt項目Data(26).intFlag   '売価税抜き
-        Kotei4 = gudt項目Data(27).intFlag   '売価税込み
-        Kotei5 = gudt項目Data(28).intFlag   '売上売価税抜き
-        Kotei6 = gudt項目Data(29).intFlag   '売上売価税込み
-        Kotei7 = gudt項目Data(30).intFlag   '原価合計税抜き
-        Kotei8 = gudt項目Data(31).intFlag   '原価合計税込み
-        Kotei9 = gudt項目Data(32).intFlag   '売価合計税抜き
-        Kotei10 = gudt項目Data(33).intFlag   '売価合計税込み
-        Kotei11 = gudt項目Data(34).intFlag   '売上売価合計税抜き
-        Kotei12 = gudt項目Data(35).intFlag   '売上売価合計税込み
+        intFlagDKIN = gudt項目Data(24).intFlag   '原価税抜き
+        intFlagDKINS = gudt項目Data(25).intFlag   '原価税込み
+        intFlagUKIN = gudt項目Data(26).intFlag   '売価税抜き
+        intFlagUKINS = gudt項目Data(27).intFlag   '売価税込み
+        intFlagURKIN = gudt項目Data(28).intFlag   '売上売価税抜き
+        intFlagURKINS = gudt項目Data(29).intFlag   '売上売価税込み
+        intFlagDKEI = gudt項目Data(30).intFlag   '原価合計税抜き
+        intFlagDKEIS = gudt項目Data(31).intFlag   '原価合計税込み
+        intFlagUKEI = gudt項目Data(32).intFlag   '売価合計税抜き
+        intFlagUKEIS = gudt項目Data(33).intFlag   '売価合計税込み
+        intFlagURKEI = gudt項目Data(34).intFlag   '売上売価合計税抜き
+        intFlagURKEIS = gudt項目Data(35).intFlag   '売上売価合計税込み
 
         clsTAX = New cls共通.mclsTAX
 
@@ -75,8 +75,8 @@ Partial Public Class mFrmH0591MT
                 End If
 
                 ' 原価
-                If Kotei1 = 0 Then
-                    If Kotei7 = 1 Then
+                If intFlagDKIN = 0 Then
+                    If intFlagDKEI = 1 Then
                         ' The unit price is the total divided by the quantity with no rounding:
                         ' 1000 / 4 gives 250, and 1000 / 3 gives 333.3333.... A quantity of 0
                         ' raises DivideByZeroException, since Decimal division never yields
@@ -84,15 +84,15 @@ Partial Public Class mFrmH0591MT
                         .mdecDKIN = .mdecDKEI / .mdecKOSU         '●原価金額税抜
                         ' Marking the unit price as known lets the tax-included cost below be
                         ' derived from it when the file gives neither tax-included cost figure.
-                        Kotei1 = 1
+                        intFlagDKIN = 1
                     Else
                         .mdecDKIN = decDKIN
                     End If
                 End If
-                If Kotei2 = 0 Then
-                    If Kotei8 = 1 Then
+                If intFlagDKINS = 0 Then
+                    If intFlagDKEIS = 1 Then
                         .mdecDKINS = .mdecDKEIS / .mdecKOSU       '原価金額税込
-                        Kotei2 = 1
+                        intFlagDKINS = 1
                     Else
                         .mdecDKINS = decDKINS
                     End If
@@ -101,123 +101,123 @@ Partial Public Class mFrmH0591MT
                 ' default written above with the value converted from the tax-included cost. Cost
                 ' conversions use mdecTAXRATE_D, while selling and sales conversions use
                 ' mdecTAXRATE.
-                If Kotei1 = 0 Then
-                    If Kotei2 = 1 Then
+                If intFlagDKIN = 0 Then
+                    If intFlagDKINS = 1 Then
                         .mdecDKIN = clsTAX.GetPriceWithoutTax(.mdecDKINS, .mdecTAXRATE_D, 2, mintHasu)
                     End If
                 End If
-                If Kotei2 = 0 Then
-                    If Kotei1 = 1 Then
+                If intFlagDKINS = 0 Then
+                    If intFlagDKIN = 1 Then
                         .mdecDKINS = clsTAX.GetPriceWithTax(.mdecDKIN, .mdecTAXRATE_D, 2, mintHasu)
                     End If
                 End If
                 ' A total the file did not give is rebuilt from the unit price, e.g. 250 × 4 =
                 ' 1000. A given total is left as it is.
-                If Kotei7 = 0 Then
+                If intFlagDKEI = 0 Then
                     .mdecDKEI = .mdecDKIN * .mdecKOSU   '●原価金額税抜
                 End If
-                If Kotei8 = 0 Then
+                If intFlagDKEIS = 0 Then
                     .mdecDKEIS = .mdecDKINS * .mdecKOSU         '原価金額税込
                 End If
 
                 ' 売上
-                If Kotei12 = 1 Then
-                    If Kotei11 = 0 Then
+                If intFlagURKEIS = 1 Then
+                    If intFlagURKEI = 0 Then
                         .mdecURKEI = clsTAX.GetPriceWithoutTax(.mdecURKEIS, .mdecTAXRATE, 2, mintHasu)         '売上売価合計税抜
                         ' Setting the flag makes the next block run, so the tax-excluded selling
                         ' total is also derived from this value.
-                        Kotei11 = 1
+                        intFlagURKEI = 1
                     End If
-                    If Kotei10 = 0 Then
+                    If intFlagUKEIS = 0 Then
                         ' The selling total with tax is the sales total with tax plus the discount
                         ' with tax, e.g. 1080 + 108 = 1188. A selling total given by the file is
                         ' kept.
                         .mdecUKEIS = .mdecURKEIS + .mdecNEBKS
-                        Kotei10 = 1
+                        intFlagUKEIS = 1
                     End If
                 End If
                 ' Reached both when the file gives the tax-excluded sales total and when it was
                 ' derived just above. In the second case the tax-included total is already flagged
                 ' and is not converted back.
-                If Kotei11 = 1 Then
-                    If Kotei12 = 0 Then
+                If intFlagURKEI = 1 Then
+                    If intFlagURKEIS = 0 Then
                         .mdecURKEIS = clsTAX.GetPriceWithTax(.mdecURKEI, .mdecTAXRATE, 2, mintHasu)         '売上売価合計税込
-                        Kotei12 = 1
+                        intFlagURKEIS = 1
                     End If
-                    If Kotei9 = 0 Then
+                    If intFlagUKEI = 0 Then
                         ' The same rule without tax: selling total = sales total + discount, e.g.
                         ' 1000 + 100 = 1100.
                         .mdecUKEI = .mdecURKEI + .mdecNEBK
-                        Kotei9 = 1
+                        intFlagUKEI = 1
                     End If
                 End If
                 ' 売価
-                If Kotei3 = 0 Then
-                    If Kotei9 = 1 Then
+                If intFlagUKIN = 0 Then
+                    If intFlagUKEI = 1 Then
                         .mdecUKIN = .mdecUKEI / .mdecKOSU         '売価金額税抜
-                        Kotei3 = 1
+                        intFlagUKIN = 1
                     Else
                         .mdecUKIN = decUKIN
                     End If
                 End If
-                If Kotei4 = 0 Then
-                    If Kotei10 = 1 Then
+                If intFlagUKINS = 0 Then
+                    If intFlagUKEIS = 1 Then
                         .mdecUKINS = .mdecUKEIS / .mdecKOSU         '売価金額税込
-                        Kotei4 = 1
+                        intFlagUKINS = 1
                     Else
                         .mdecUKINS = decUKINS
                     End If
                 End If
-                If Kotei5 = 0 Then
-                    If Kotei11 = 1 Then
+                If intFlagURKIN = 0 Then
+                    If intFlagURKEI = 1 Then
                         .mdecURKIN = .mdecURKEI / .mdecKOSU         '売上金額売価税抜
-                        Kotei5 = 1
+                        intFlagURKIN = 1
                     Else
                         .mdecURKIN = decURKIN
                     End If
                 End If
-                If Kotei6 = 0 Then
-                    If Kotei12 = 1 Then
+                If intFlagURKINS = 0 Then
+                    If intFlagURKEIS = 1 Then
                         .mdecURKINS = .mdecURKEIS / .mdecKOSU       '売上金額売価税込
-                        Kotei6 = 1
+                        intFlagURKINS = 1
                     Else
                         .mdecURKINS = decURKINS
                     End If
                 End If
                 ' The 売価 default written above survives only when neither the total nor the
                 ' other-tax unit price is known; otherwise it is replaced here.
-                If Kotei3 = 0 Then
-                    If Kotei4 = 1 Then
+                If intFlagUKIN = 0 Then
+                    If intFlagUKINS = 1 Then
                         .mdecUKIN = clsTAX.GetPriceWithoutTax(.mdecUKINS, .mdecTAXRATE, 2, mintHasu)          '売価金額税抜
                     End If
                 End If
-                If Kotei4 = 0 Then
-                    If Kotei3 = 1 Then
+                If intFlagUKINS = 0 Then
+                    If intFlagUKIN = 1 Then
                         .mdecUKINS = clsTAX.GetPriceWithTax(.mdecUKIN, .mdecTAXRATE, 2, mintHasu)         '売価金額税込
                     End If
                 End If
-                If Kotei5 = 0 Then
-                    If Kotei6 = 1 Then
+                If intFlagURKIN = 0 Then
+                    If intFlagURKINS = 1 Then
                         .mdecURKIN = clsTAX.GetPriceWithoutTax(.mdecURKINS, .mdecTAXRATE, 2, mintHasu)         '売上金額売価税抜
                     End If
                 End If
-                If Kotei6 = 0 Then
-                    If Kotei5 = 1 Then
+                If intFlagURKINS = 0 Then
+                    If intFlagURKIN = 1 Then
                         .mdecURKINS = clsTAX.GetPriceWithTax(.mdecURKIN, .mdecTAXRATE, 2, mintHasu)         '売上金額売価税込
                     End If
                 End If
                 ' Totals are recomputed only where the flag is still 0. A total that was given, or
                 ' that a unit price was divided from above, is not rebuilt from that unit price.
-                If Kotei9 = 0 Then
+                If intFlagUKEI = 0 Then
                     .mdecUKEI = .mdecUKIN * .mdecKOSU           '売価金額税抜
                 End If
-                If Kotei10 = 0 Then
+                If intFlagUKEIS = 0 Then
                     .mdecUKEIS = .mdecUKINS * .mdecKOSU         '売価金額税込
                 End If
-                If Kotei11 = 0 Then
+                If intFlagURKEI = 0 Then
                     .mdecURKEI = .mdecURKIN * .mdecKOSU         '売上金額売価税抜
                 End If
-                If Kotei12 = 0 Then
+                If intFlagURKEIS = 0 Then
                     .mdecURKEIS = .mdecURKINS * .mdecKOSU       '売上金額売価税込
                 End If
             End With
@@ -259,8 +259,8 @@ Partial Public Class mFrmH0591MT
                 If .mintMax <> 0 Then
                     ' Column 92 gets "9" and column 91 gets the text 登録済み, both on the same CSV
                     ' line.
-                    Call FncFncCSV_Data_Set(intLine, 92, "9")       'データ取込
-                    Call FncFncCSV_Data_Set(intLine, 91, "登録済み")       'データ取込
+                    Call FncCSV_Data_Set(intLine, 92, "9")       'データ取込
+                    Call FncCSV_Data_Set(intLine, 91, "登録済み")       'データ取込
                 End If
             End If
         End With

@@ -16,12 +16,12 @@ Partial Public Class mFrmH0591MT
     '備考      :
     '*****************************************************************************************
 
-    Private Function FncFncCSV_Data_Set(ByVal intLine As Integer, _
+    Private Function FncCSV_Data_Set(ByVal intLine As Integer, _
                                         ByVal intXml As Integer, _
                                         ByVal strData As String) As Boolean
 
         '戻り値初期化()
-        FncFncCSV_Data_Set = True
+        FncCSV_Data_Set = True
 
         ' Every path that completes returns True, and field problems are reported only through
         ' mintERR and mstrErr. Empty or non-numeric text makes CInt, CLng or CDec throw, and that

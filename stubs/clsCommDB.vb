@@ -173,7 +173,7 @@ Namespace clsCommDB
                         mintCSV_Write_Status = 1
                         Exit Sub
                     End If
-                    psbCSV_Write_Set(dlg.FileName)
+                    subCSV_Write_Set(dlg.FileName)
                 End Using
             Catch ex As Exception
                 psbログ出力ERR_LOG("", "書出ファイルを選択できませんでした。", ex)
@@ -182,7 +182,7 @@ Namespace clsCommDB
         End Sub
 
         ''' <summary>選ばれたファイルを書出先にする（既存ファイルは上書き確認）</summary>
-        Private Sub psbCSV_Write_Set(ByVal strFile As String)
+        Private Sub subCSV_Write_Set(ByVal strFile As String)
             If Not strFile.EndsWith(mstrCSV_Write_Filter_Chk, StringComparison.OrdinalIgnoreCase) Then
                 strFile = strFile & mstrCSV_Write_Filter_Chk
             End If
