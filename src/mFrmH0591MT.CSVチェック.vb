@@ -195,7 +195,6 @@ Partial Public Class mFrmH0591MT
     '========================================================================================
     Private Function FncFile_Check() As Boolean
 
-        Dim strBuff As String
         Dim intLoop As Integer
         Dim sr As System.IO.StreamReader
 
@@ -215,7 +214,7 @@ Partial Public Class mFrmH0591MT
                 Do While sr.Peek() <> -1
                     intLoop = intLoop + 1
                     '--- 1行読込み ---
-                    strBuff = sr.ReadLine()
+                    sr.ReadLine()
                 Loop
                 ' Each flag removes one line from the count. For example, 12 physical lines with
                 ' both flags set give 10.

@@ -185,10 +185,6 @@ Partial Public Class mFrmH0591MT
 
         End Select
 
-
-        ' e is passed ByVal, so clearing it has no effect outside this handler.
-        e = 0
-
     End Sub
 
 #End Region
@@ -443,7 +439,6 @@ Partial Public Class mFrmH0591MT
     End Function
 
     Private Sub subＣＳＶ書出処理()
-        Dim strCSV_Write_File_Name As String
         Dim intCSV_Result As Integer
 
         With gobjCommDB
@@ -471,7 +466,6 @@ Partial Public Class mFrmH0591MT
         gobjCommDB.mstrCSV_Write_Filter_Chk = ".CSV"
 
         gobjCommDB.pfcCSV_Write_Main()
-        strCSV_Write_File_Name = gobjCommDB.mstrCSV_Write_File_Name
         intCSV_Result = gobjCommDB.mintCSV_Write_Status
 
         ' Status 0 means a file was chosen. Status 1, 2 and any other value show messages 21, 23
@@ -599,9 +593,6 @@ Partial Public Class mFrmH0591MT
         Dim i As Integer
 
         Dim strItem As String
-        Dim intCount As Integer
-
-        intCount = 0
 
 
         blnCHK = True

@@ -34,14 +34,12 @@ Partial Public Class mFrmH0591MT
 			End If
 			gudtM(gintWriteLine).intLine = .mintGYO
 			gudtM(gintWriteLine).intMKUBN = 0
-			gudtM(gintWriteLine).intLine = .mintGYO
 			gudtM(gintWriteLine).lngTANTO = glngTANTO
 			gudtM(gintWriteLine).intSIIRE = .mintSIIRE
 			gudtM(gintWriteLine).intMAKER = .mintMAKER
 			gudtM(gintWriteLine).intBUMON = .mintBUMON
 			gudtM(gintWriteLine).lngJAN = .mlngJAN
 			gudtM(gintWriteLine).intMIX = .mintMIX
-			gudtM(gintWriteLine).lngJAN = .mlngJAN
 			gudtM(gintWriteLine).intITAK = .mintITAK
 			gudtM(gintWriteLine).intTAXKUBN = .mintTAXKUBN
 			gudtM(gintWriteLine).decKOSU = .mdecKOSU
@@ -92,7 +90,6 @@ Partial Public Class mFrmH0591MT
             .intREGNO = gudtURTZ(intLine).mintREGNO
             .intKUBN = gudtURTZ(intLine).mintKUBN
             .intDENP = gudtURTZ(intLine).mintDENP
-            .intKUBN = gudtURTZ(intLine).mintKUBN
 
             .lngKYAKU = glngKYAKU
             .lngCCD = glngCCD	'現体対応(CCD)	2009/08/29
@@ -391,37 +388,18 @@ Partial Public Class mFrmH0591MT
 
 	End Sub
 	Private Function FncURTZ_Write() As Boolean
-		Dim intMCount As Integer
-		Dim intTCount As Integer
-
 		FncURTZ_Write = True
 		' Index 0 is unused, so Length - 1 is the count and highest index. For example, three
 		' lines give Length 4 and Max 3.
-		intMCount = gudtM.Length - 1
-		intTCount = gudtT.Length - 1
-
-
-		ReDim gobjURTZ.mudtM(gudtM.Length)
-		' Arrays are reference types, so mudtM now refers to the gudtM array rather than the one
-		' just sized.
 		gobjURTZ.mudtM = gudtM
-		gobjURTZ.mintM_udt_Max = intMCount
-		ReDim gobjURTZ.mudtT(gudtT.Length)
+		gobjURTZ.mintM_udt_Max = gudtM.Length - 1
 		gobjURTZ.mudtT = gudtT
-		gobjURTZ.mintT_udt_Max = intTCount
+		gobjURTZ.mintT_udt_Max = gudtT.Length - 1
 
 		gobjURTZ.mudtKey = gudtKEY
 
         ' The insert result replaces the True set above and becomes this function's result.
         FncURTZ_Write = gobjURTZ.FncURTZ_Insert_Syori()
-
-        Dim buf As String = ""                                          ' V5.0 ADD 20171204
-
-        buf = buf & "処理日付:" & Format(gudtKEY.intS_DATE, "#0") & ","   ' V5.0 ADD 20171204
-        buf = buf & "店舗:" & Format(gudtKEY.intTENPO, "#0") & ","        ' V5.0 ADD 20171204
-        buf = buf & "レジ番号:" & Format(gudtKEY.intREGNO, "#0") & ","     ' V5.0 ADD 20171204
-        buf = buf & "区分:" & Format(gudtKEY.intKUBN, "#0") & ","          ' V5.0 ADD 20171204
-        buf = buf & "伝票番号:" & Format(gudtKEY.intDENP, "#0") & ","      ' V5.0 ADD 20171204
 
     End Function
 

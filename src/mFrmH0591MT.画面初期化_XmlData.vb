@@ -86,7 +86,6 @@ Partial Public Class mFrmH0591MT
     ''' </summary>
     Private Function FncPDFFile_Out() As Integer
 
-        Dim strPDF_Name As String
 
         Dim intPDF_Status As Integer
         '----------------------------------------------------
@@ -104,11 +103,10 @@ Partial Public Class mFrmH0591MT
         gobjCommDB.mstrCSV_Write_Filter = "PDFファイル(*.pdf)|*.PDF"
         gobjCommDB.mstrCSV_Write_Filter_Chk = ".PDF"
 
-        ' All the mstrCSV_Write_* settings must be set before this call, and the file name and
-        ' status are read only after it returns.
+        ' All the mstrCSV_Write_* settings must be set before this call, and the status is read
+        ' only after it returns.
         gobjCommDB.pfcCSV_Write_Main()
 
-        strPDF_Name = gobjCommDB.mstrCSV_Write_File_Name
         intPDF_Status = gobjCommDB.mintCSV_Write_Status
 
         Select Case intPDF_Status

@@ -502,11 +502,9 @@ Partial Public Class mFrmH0591MT
                     '消費税ＣＤＤ
                     .mintTAXNO_D = CInt(Trim(strData))
                     If intCheck = 1 Then
-                        If intCheck = 1 Then
-                            If FncTaxmf_Check(.mintTAXNO_D) = False Then
-                                .mintERR = gintERRType
-                                .mstrErr = .mstrErr & "," & strName & "(" & .mintTAXNO_D & ")"
-                            End If
+                        If FncTaxmf_Check(.mintTAXNO_D) = False Then
+                            .mintERR = gintERRType
+                            .mstrErr = .mstrErr & "," & strName & "(" & .mintTAXNO_D & ")"
                         End If
                     End If
                 Case 63
