@@ -8,10 +8,10 @@ Partial Public Class mFrmH0591MT
     Inherits System.Windows.Forms.Form
 
 #Region " ファンクションキーパネル 押されたキーを通知 "
-    Private Sub CntFP_cntFkey_Down(ByVal e As Integer) _
+    Private Sub CntFP_cntFkey_Down(ByVal intKey As Integer) _
         Handles CntFP.cntFkey_Down
 
-        Select Case e
+        Select Case intKey
 
             '終了
             Case 1

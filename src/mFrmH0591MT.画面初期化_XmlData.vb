@@ -53,21 +53,21 @@ Partial Public Class mFrmH0591MT
         gFrm店舗選択.mstr名称 = "対象店舗自由"
         gFrm店舗選択.subProc_Ｇ全解除()
 
-        ' Only F1, F9, F10, F11, F13, F17 and F21 are enabled here. Recalculation, store and
-        ' register selection, re-import, restore and register stay off.
-        Fkey(1) = True      'F1:取込ファイル 
-        Fkey(3) = False     'F3：再計算
-        Fkey(5) = False     'F5：指定店舗 
-        Fkey(6) = False     'F6：指定レジ
-        Fkey(7) = False     'F7：ファイル再取込 
-        Fkey(8) = False     'F8：データ復元 
-        Fkey(10) = True     ' ｵﾌﾟｼｮﾝ/ｸﾘｱー
-        Fkey(9) = True      'F9：エラーNG開き
-        Fkey(11) = True     'F11：精算機更新 
-        Fkey(12) = False    'F12：登録
-        Fkey(13) = True     'F13：閉じる　
-        Fkey(17) = True     'F17 ﾌｧｲﾙ結合呼出 
-        Fkey(21) = True     'F21：精算機レシート展開
+        ' Only F1, F9, F10, F11, F13, F17 and F21 are enabled here. 中止, the error list keys
+        ' F5 to F8 and 実行 stay off until a load.
+        Fkey(1) = True      'F1：終了
+        Fkey(3) = False     'F3：中止
+        Fkey(5) = False     'F5：ｴﾗｰ表示
+        Fkey(6) = False     'F6：ｴﾗｰ印字
+        Fkey(7) = False     'F7：ｴﾗｰＰＤＦ
+        Fkey(8) = False     'F8：ｴﾗｰCSV
+        Fkey(10) = True     'F10：読込
+        Fkey(9) = True      'F9：定義確認
+        Fkey(11) = True     'F11：検索
+        Fkey(12) = False    'F12：実行
+        Fkey(13) = True     'F13：担当者
+        Fkey(17) = True     'F17：設定
+        Fkey(21) = True     'F21：定義変更
         subFkey_Function()
         '*---　状態表示 ---*
         CntFP.mcntFPstrMsg = ""
